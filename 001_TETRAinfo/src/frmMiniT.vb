@@ -535,7 +535,7 @@ Public Class frmMiniT
             sw.WriteLine("TCPort=" & TCPort.ToString)
             sw.WriteLine("TCUserKey=" & TCUserkey.Trim)
             ' True is written as 1 and False as 0.
-            sw.WriteLine("TCSSL=" & Convert.ToInt32(TCSSL).ToString)
+            sw.WriteLine("TCSSL=" & System.Convert.ToInt32(TCSSL).ToString)
 
             sw.WriteLine("Key1Text=" & My.Settings.Key1Text)
             sw.WriteLine("Key1Color=" & My.Settings.Key1Color.ToArgb.ToString)
@@ -610,7 +610,7 @@ Public Class frmMiniT
                             If s(0).ToLower = "tcport" Then TCPort = Val(s(1))
                             If s(0).ToLower = "tcserver" Then TCServer = s(1)
                             If s(0).ToLower = "tcuserkey" Then TCUserkey = s(1)
-                            If s(0).ToLower = "tcssl" Then TCSSL = Convert.ToBoolean(CInt(Val(s(1).Trim)))
+                            If s(0).ToLower = "tcssl" Then TCSSL = System.Convert.ToBoolean(CInt(Val(s(1).Trim)))
 
                             If s(0).ToLower = "key1text" Then My.Settings.Key1Text = s(1)
                             If s(0).ToLower = "key1color" Then My.Settings.Key1Color = Color.FromArgb(Val(s(1)))
@@ -905,7 +905,7 @@ Public Class frmMiniT
 
                 ' Sec-WebSocket-Key must be base64 of 16 random bytes, which gives 24 characters.
                 C &= "Sec-WebSocket-Version: 13" & vbCrLf &
-                     "Sec-WebSocket-Key: " & Convert.ToBase64String(EncodingDefault.GetBytes(RandomKey(16))) & vbCrLf &
+                     "Sec-WebSocket-Key: " & System.Convert.ToBase64String(EncodingDefault.GetBytes(RandomKey(16))) & vbCrLf &
                      "Connection: keep-alive, Upgrade" & vbCrLf &
                      "Upgrade: websocket" & vbCrLf & vbCrLf
 
@@ -1019,7 +1019,7 @@ Public Class frmMiniT
                 C &= "Host: " & TCServer & vbCrLf
 
                 C &= "Sec-WebSocket-Version: 13" & vbCrLf &
-                     "Sec-WebSocket-Key: " & Convert.ToBase64String(EncodingDefault.GetBytes(RandomKey(16))) & vbCrLf &
+                     "Sec-WebSocket-Key: " & System.Convert.ToBase64String(EncodingDefault.GetBytes(RandomKey(16))) & vbCrLf &
                      "Connection: keep-alive, Upgrade" & vbCrLf &
                      "Upgrade: websocket" & vbCrLf & vbCrLf
 
