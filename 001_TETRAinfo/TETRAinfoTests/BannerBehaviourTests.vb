@@ -1,0 +1,110 @@
+Imports System.Net.Sockets
+Imports System.Text
+Imports TETRAinfo
+
+Public Class BannerBehaviourTests
+
+    <Fact>
+    Public Sub StartShowsTheYearAndABlueBarOverTheBackdrop()
+        UiThread.Run(Sub()
+                         Dim F = UiThread.Banner()
+                         Assert.Equal("TETRAcontrol® - (c) " & Now.Year & " Musterfirma AG", UiThread.StartText)
+                         Assert.Equal(Color.Blue.ToArgb, UiThread.StartColor.ToArgb)
+                         Dim B = TETRAinfo.My.MyProject.Forms.frmBack
+                         Assert.True(B.Visible)
+                         Assert.False(B.ShowInTaskbar)
+                         Assert.Equal(F.Bounds, B.Bounds)
+                         ' The backdrop follows the banner.
+                         F.Left += 7
+                         F.Width -= 9
+                         Assert.Equal(F.Bounds, B.Bounds)
+                     End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub FadesAfterTheIntervalButNotWhileConfiguringOrAt998000()
+        UiThread.Run(Sub()
+                         Dim F = UiThread.Banner()
+                         Dim Saved As Integer = F.cfgTimerInterval
+                         Dim T As New TextPlus With {.Text = "Fade"}
+                         Try
+                             F.cfgTimerInterval = 998000
+                             F.ShowText(T)
+                             F.Timer1.Interval = 50
+                             Assert.False(UiThread.WaitFor(Function() Not F.Visible, 0.5))
+
+                             ' An interval longer than the one-second fade, so ticks do not pile up.
+                             F.cfgTimerInterval = 1500
+                             TETRAinfo.My.MyProject.Forms.frmConfig.Show()
+                             F.ShowText(T)
+                             F.Timer1.Interval = 50
+                             Assert.False(UiThread.WaitFor(Function() Not F.Visible, 0.5))
+                             TETRAinfo.My.MyProject.Forms.frmConfig.Hide()
+                             F.Timer1.Interval = 1500
+
+                             Assert.True(UiThread.WaitFor(Function() Not F.Visible, 5))
+                             Assert.False(TETRAinfo.My.MyProject.Forms.frmBack.Visible)
+
+                             ' The tray menu's "Anzeigen" shows it again.
+                             F.mniShow.PerformClick()
+                             Assert.True(F.Visible)
+                             Assert.Equal(1.0, F.Opacity)
+                         Finally
+                             F.cfgTimerInterval = Saved
+                             F.Timer1.Interval = Saved
+                         End Try
+                     End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub SettingsWindowChangesTheBannerAndTheListener()
+        UiThread.Run(Sub()
+                         Dim F = UiThread.Banner()
+                         Dim C = TETRAinfo.My.MyProject.Forms.frmConfig
+                         F.mniEinstellungen.PerformClick()
+                         Assert.True(C.Visible)
+                         Assert.Equal(F.UDPPort.ToString, C.txtUDPPort1.Text)
+
+                         C.txtUDPPort2.Text = "12199"
+                         C.txtTimerInterval.Text = "6500"
+                         C.btnBackColor.BackColor = Color.FromArgb(9, 8, 7)
+                         C.txtKey2Text.Text = "Zug"
+                         C.btnKey2Color.BackColor = Color.FromArgb(0, 128, 255)
+                         C.btnApply.PerformClick()
+                         C.Hide()
+                         Assert.Equal(6500, F.cfgTimerInterval)
+                         Assert.Equal(12199, TETRAinfo.My.MySettings.Default.UDPPort2)
+                         Assert.Equal(Color.FromArgb(9, 8, 7).ToArgb, TETRAinfo.My.MyProject.Forms.frmBack.BackColor.ToArgb)
+
+                         Using U As New UdpClient()
+                             Dim B As Byte() = Encoding.UTF8.GetBytes("1{""SrcISSIname"":""Lok 5"",""GSSIname"":""Zug 1"",""Text"":""Port zwei""}")
+                             U.Send(B, B.Length, "127.0.0.1", 12199)
+                         End Using
+                         Assert.True(UiThread.WaitFor(Function() F.lbl1.Text.StartsWith("Lok 5 * Port zwei")), F.lbl1.Text)
+                         Assert.Equal(Color.FromArgb(0, 128, 255).ToArgb, F.pbColor.BackColor.ToArgb)
+                     End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub SettingsSurviveARestart()
+        UiThread.Run(Sub()
+                         Dim F = UiThread.Banner()
+                         Dim S = TETRAinfo.My.MySettings.Default
+                         F.Location = New Point(40, 60)
+                         F.cfgForeColor = Color.FromArgb(5, 6, 7)
+                         F.TCServer = "funk.local"
+                         F.SettingsSave()
+                         F.TCServer = ""
+                         F.cfgForeColor = Color.White
+                         F.Location = New Point(0, 0)
+
+                         S.Reload()
+                         F.SettingsLoad()
+                         Assert.Equal(New Point(40, 60), F.Location)
+                         Assert.Equal(Color.FromArgb(5, 6, 7).ToArgb, F.cfgForeColor.ToArgb)
+                         Assert.Equal("funk.local", F.TCServer)
+                         F.TCServer = ""
+                         F.SettingsSave()
+                     End Sub)
+    End Sub
+End Class
