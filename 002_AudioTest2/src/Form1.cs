@@ -815,7 +815,6 @@ public class Form1 : Form
         //
         // Button3
         //
-        Button3.Enabled = false;
         Button3.Location = new Point(789, 11);
         Button3.Margin = new Padding(4, 5, 4, 5);
         Button3.Name = "Button3";
@@ -826,7 +825,6 @@ public class Form1 : Form
         //
         // Button4
         //
-        Button4.Enabled = false;
         Button4.Location = new Point(789, 60);
         Button4.Margin = new Padding(4, 5, 4, 5);
         Button4.Name = "Button4";
@@ -837,7 +835,6 @@ public class Form1 : Form
         //
         // Button5
         //
-        Button5.Enabled = false;
         Button5.Location = new Point(789, 105);
         Button5.Margin = new Padding(4, 5, 4, 5);
         Button5.Name = "Button5";
@@ -932,7 +929,7 @@ public class Form1 : Form
         //
         AutoScaleDimensions = new SizeF(9f, 20f);
         AutoScaleMode = AutoScaleMode.Font;
-        ClientSize = new Size(789, 483);
+        ClientSize = new Size(920, 483);
         Controls.Add(LblDev1);
         Controls.Add(LblDev);
         Controls.Add(Label4);
