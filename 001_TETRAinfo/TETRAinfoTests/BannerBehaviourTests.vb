@@ -107,4 +107,25 @@ Public Class BannerBehaviourTests
                          F.SettingsSave()
                      End Sub)
     End Sub
+
+    <Fact>
+    Public Sub FirstStartSavesTheDefaultColours()
+        ' TETRAinfo.exe itself, with a home of its own: its first start upgrades and saves the settings.
+        Dim Home As String = IO.Path.Combine(IO.Path.GetTempPath(), "TETRAinfoHome" & Guid.NewGuid.ToString("N"))
+        Dim Start As New ProcessStartInfo("mono", """" & GetType(frmMiniT).Assembly.Location & """ none") With {.UseShellExecute = False}
+        Start.EnvironmentVariables("HOME") = Home
+        Start.EnvironmentVariables.Remove("XDG_DATA_HOME")
+        Using Program As Process = Process.Start(Start)
+            Dim Saved As String() = {}
+            UiThread.WaitFor(Function()
+                                 Saved = If(IO.Directory.Exists(Home), IO.Directory.GetFiles(Home, "user.config", IO.SearchOption.AllDirectories), {})
+                                 Return Saved.Length > 0 AndAlso IO.File.ReadAllText(Saved(0)).Contains("Key4Color")
+                             End Function, 20)
+            Program.Kill()
+            Dim Config As String = IO.File.ReadAllText(Saved(0))
+            Assert.Contains("<value>0, 0, 224</value>", Config)
+            Assert.Contains("<value>Cyan</value>", Config)
+        End Using
+        IO.Directory.Delete(Home, True)
+    End Sub
 End Class
