@@ -61,6 +61,10 @@ Public Class BannerBehaviourTests
         UiThread.Run(Sub()
                          Dim F = UiThread.Banner()
                          Dim C = TETRAinfo.My.MyProject.Forms.frmConfig
+                         ' Ctrl+K, as the banner receives it, and the tray menu's "Einstellungen".
+                         GetType(Form).GetMethod("OnKeyDown", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(F, {New KeyEventArgs(Keys.Control Or Keys.K)})
+                         Assert.True(C.Visible)
+                         C.Hide()
                          F.mniEinstellungen.PerformClick()
                          Assert.True(C.Visible)
                          Assert.Equal(F.UDPPort.ToString, C.txtUDPPort1.Text)

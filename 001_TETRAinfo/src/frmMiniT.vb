@@ -753,14 +753,14 @@ Public Class frmMiniT
     Private Sub frmMiniT_KeyDown(sender As Object, e As KeyEventArgs) Handles Me.KeyDown
 
         ' Ctrl+K opens the config window and stops the hide timer.
-        If e.KeyValue = Keys.K And e.Control = True Then
+        If e.KeyCode = Keys.K And e.Control = True Then
             Timer1.Stop()
 
             frmConfig.Show()
         End If
 
         ' Ctrl+Q saves the settings, then End stops the process right after the close.
-        If e.KeyValue = Keys.Q And e.Control = True Then
+        If e.KeyCode = Keys.Q And e.Control = True Then
             SettingsSave()
 
             Me.Close()
