@@ -56,13 +56,36 @@ Public Class BannerBehaviourTests
                      End Sub)
     End Sub
 
+    Private Shared Sub Raise(F As Form, Handler As String, E As EventArgs)
+        GetType(Form).GetMethod(Handler, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(F, {E})
+    End Sub
+
+    <Fact>
+    Public Sub HoverHoldsTheBannerAndDoubleClickTogglesTheBorder()
+        UiThread.Run(Sub()
+                         Dim F = UiThread.Banner()
+                         F.ShowText(New TextPlus With {.Text = "Halten"})
+                         Raise(F, "OnMouseEnter", EventArgs.Empty)
+                         Assert.False(F.Timer1.Enabled)
+                         Raise(F, "OnMouseLeave", EventArgs.Empty)
+                         Assert.True(F.Timer1.Enabled)
+
+                         Dim Before As FormBorderStyle = F.FormBorderStyle
+                         Raise(F, "OnMouseDoubleClick", New MouseEventArgs(MouseButtons.Left, 2, 5, 5, 0))
+                         Assert.NotEqual(Before, F.FormBorderStyle)
+                         Raise(F, "OnMouseDoubleClick", New MouseEventArgs(MouseButtons.Left, 2, 5, 5, 0))
+                         Assert.Equal(Before, F.FormBorderStyle)
+                         Assert.Equal(F.Bounds, TETRAinfo.My.MyProject.Forms.frmBack.Bounds)
+                     End Sub)
+    End Sub
+
     <Fact>
     Public Sub SettingsWindowChangesTheBannerAndTheListener()
         UiThread.Run(Sub()
                          Dim F = UiThread.Banner()
                          Dim C = TETRAinfo.My.MyProject.Forms.frmConfig
                          ' Ctrl+K, as the banner receives it, and the tray menu's "Einstellungen".
-                         GetType(Form).GetMethod("OnKeyDown", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(F, {New KeyEventArgs(Keys.Control Or Keys.K)})
+                         Raise(F, "OnKeyDown", New KeyEventArgs(Keys.Control Or Keys.K))
                          Assert.True(C.Visible)
                          C.Hide()
                          F.mniEinstellungen.PerformClick()
