@@ -34,6 +34,7 @@ Public Class BannerTests
                          Assert.True(UiThread.WaitFor(Function() F.lbl1.Text = "Florian 1 * Hallo"), F.lbl1.Text)
                          Assert.Equal(Color.Red.ToArgb, F.pbColor.BackColor.ToArgb)
                          Assert.True(F.Visible)
+                         Assert.EndsWith(" Florian 1 * Hallo", F.notifyIcon1.Text)
 
                          ' GPS reports and datagrams without the leading "1" are not shown; the
                          ' message after them is, with the group name and the other key's colour.

@@ -100,6 +100,14 @@ Public Class LiveFeedTests
                                  F.TCClSendData = Now.AddSeconds(-56)
                                  Assert.True(UiThread.WaitFor(Function() Server.HasPrinted("ping TETRAinfo"), 15), Server.Output)
 
+                                 ' A link silent for 200 s is dropped; the banner connects anew.
+                                 UiThread.WaitFor(Function() False, 1)
+                                 F.TCClReceiveData = Now.AddSeconds(-201)
+                                 Assert.True(UiThread.WaitFor(Function() Server.HasPrinted("disconnected"), 15), Server.Output)
+                                 Connect(Server, 3042, False)
+                                 Server.Send(Radios)
+                                 Assert.True(UiThread.WaitFor(Function() F.TCgeraet(1).Name = "MRT 1"), Server.Output)
+
                                  Server.Send("close")
                                  Assert.True(UiThread.WaitFor(Function() F.TCgeraet(1).Name = "" And F.TCgeraet(2).Name = ""), Server.Output)
                                  Assert.False(F.TCCl.IsConnected)
