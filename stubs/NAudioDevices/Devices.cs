@@ -9,7 +9,7 @@ using System.Linq;
 
 namespace NAudio.Wave
 {
-    public static class SoundDevices
+    internal static class SoundDevices
     {
         public static string Folder =>
             System.Environment.GetEnvironmentVariable("AUDIOTEST_DEVICES") is { Length: > 0 } f ? f : "devices";
