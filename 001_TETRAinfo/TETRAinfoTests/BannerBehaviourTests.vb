@@ -1,5 +1,3 @@
-Imports System.Net.Sockets
-Imports System.Text
 Imports TETRAinfo
 
 Public Class BannerBehaviourTests
@@ -103,10 +101,7 @@ Public Class BannerBehaviourTests
                          Assert.Equal(12199, TETRAinfo.My.MySettings.Default.UDPPort2)
                          Assert.Equal(Color.FromArgb(9, 8, 7).ToArgb, TETRAinfo.My.MyProject.Forms.frmBack.BackColor.ToArgb)
 
-                         Using U As New UdpClient()
-                             Dim B As Byte() = Encoding.UTF8.GetBytes("1{""SrcISSIname"":""Lok 5"",""GSSIname"":""Zug 1"",""Text"":""Port zwei""}")
-                             U.Send(B, B.Length, "127.0.0.1", 12199)
-                         End Using
+                         BannerTests.SendUdp(12199, BannerTests.Msg("Lok 5", "Zug 1", "Port zwei"))
                          Assert.True(UiThread.WaitFor(Function() F.lbl1.Text.StartsWith("Lok 5 * Port zwei")), F.lbl1.Text)
                          Assert.Equal(Color.FromArgb(0, 128, 255).ToArgb, F.pbColor.BackColor.ToArgb)
                      End Sub)

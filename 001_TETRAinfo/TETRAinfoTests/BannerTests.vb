@@ -7,14 +7,14 @@ Imports TETRAinfo
 
 Public Class BannerTests
 
-    Private Shared Sub SendUdp(Port As Integer, Datagram As String)
+    Friend Shared Sub SendUdp(Port As Integer, Datagram As String)
         Using U As New UdpClient()
             Dim B As Byte() = Encoding.UTF8.GetBytes(Datagram)
             U.Send(B, B.Length, "127.0.0.1", Port)
         End Using
     End Sub
 
-    Private Shared Function Msg(Src As String, Group As String, Text As String) As String
+    Friend Shared Function Msg(Src As String, Group As String, Text As String) As String
         Return "1{""SrcISSIname"":""" & Src & """,""GSSIname"":""" & Group & """,""Text"":""" & Text & """}"
     End Function
 
