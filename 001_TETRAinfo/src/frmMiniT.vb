@@ -439,6 +439,7 @@ Public Class frmMiniT
         Catch ex As Exception
 
         End Try
+        notifyIcon1.Visible = False
     End Sub
 
     Public Sub SettingsLoad()
