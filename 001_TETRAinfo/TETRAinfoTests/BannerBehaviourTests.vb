@@ -91,13 +91,17 @@ Public Class BannerBehaviourTests
                          Assert.Equal(F.UDPPort.ToString, C.txtUDPPort1.Text)
 
                          C.txtUDPPort2.Text = "12199"
-                         C.txtTimerInterval.Text = "6500"
+                         C.numTimerInterval.Text = "6500"
                          C.btnBackColor.BackColor = Color.FromArgb(9, 8, 7)
                          C.txtKey2Text.Text = "Zug"
                          C.btnKey2Color.BackColor = Color.FromArgb(0, 128, 255)
                          C.btnApply.PerformClick()
-                         C.Hide()
                          Assert.Equal(6500, F.cfgTimerInterval)
+                         ' An emptied display time is no time at all: the banner keeps one of at least 1 ms.
+                         C.numTimerInterval.Text = ""
+                         C.btnApply.PerformClick()
+                         C.Hide()
+                         Assert.True(F.cfgTimerInterval >= 1, F.cfgTimerInterval.ToString)
                          Assert.Equal(12199, TETRAinfo.My.MySettings.Default.UDPPort2)
                          Assert.Equal(Color.FromArgb(9, 8, 7).ToArgb, TETRAinfo.My.MyProject.Forms.frmBack.BackColor.ToArgb)
 

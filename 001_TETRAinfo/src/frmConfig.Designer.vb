@@ -20,8 +20,8 @@ Partial Class frmConfig
     'NOTE: The following procedure is required by the Windows Form Designer
     <System.Diagnostics.DebuggerStepThrough()>
     Private Sub InitializeComponent()
-        Me.lbltxtTimerInterval = New System.Windows.Forms.Label()
-        Me.txtTimerInterval = New System.Windows.Forms.TextBox()
+        Me.lblnumTimerInterval = New System.Windows.Forms.Label()
+        Me.numTimerInterval = New System.Windows.Forms.NumericUpDown()
         Me.lbltxtBackOpacity = New System.Windows.Forms.Label()
         Me.txtBackOpacity = New System.Windows.Forms.TextBox()
         Me.lblbtnBackColor = New System.Windows.Forms.Label()
@@ -58,23 +58,26 @@ Partial Class frmConfig
         Me.btnApply = New System.Windows.Forms.Button()
         Me.btnSave = New System.Windows.Forms.Button()
         Me.btnLoad = New System.Windows.Forms.Button()
+        CType(Me.numTimerInterval, System.ComponentModel.ISupportInitialize).BeginInit()
         Me.SuspendLayout()
         '
-        'lbltxtTimerInterval
+        'lblnumTimerInterval
         '
-        Me.lbltxtTimerInterval.AutoSize = True
-        Me.lbltxtTimerInterval.Location = New System.Drawing.Point(12, 15)
-        Me.lbltxtTimerInterval.Name = "lbltxtTimerInterval"
-        Me.lbltxtTimerInterval.Size = New System.Drawing.Size(170, 20)
-        Me.lbltxtTimerInterval.TabIndex = 0
-        Me.lbltxtTimerInterval.Text = "Anzeigedauer (ms)"
+        Me.lblnumTimerInterval.AutoSize = True
+        Me.lblnumTimerInterval.Location = New System.Drawing.Point(12, 15)
+        Me.lblnumTimerInterval.Name = "lblnumTimerInterval"
+        Me.lblnumTimerInterval.Size = New System.Drawing.Size(170, 20)
+        Me.lblnumTimerInterval.TabIndex = 0
+        Me.lblnumTimerInterval.Text = "Anzeigedauer (ms)"
         '
-        'txtTimerInterval
+        'numTimerInterval
         '
-        Me.txtTimerInterval.Location = New System.Drawing.Point(187, 12)
-        Me.txtTimerInterval.Name = "txtTimerInterval"
-        Me.txtTimerInterval.Size = New System.Drawing.Size(150, 26)
-        Me.txtTimerInterval.TabIndex = 1
+        Me.numTimerInterval.Location = New System.Drawing.Point(187, 12)
+        Me.numTimerInterval.Maximum = New Decimal(New Integer() {2147483647, 0, 0, 0})
+        Me.numTimerInterval.Minimum = New Decimal(New Integer() {1, 0, 0, 0})
+        Me.numTimerInterval.Name = "numTimerInterval"
+        Me.numTimerInterval.Size = New System.Drawing.Size(150, 26)
+        Me.numTimerInterval.TabIndex = 1
         '
         'lbltxtBackOpacity
         '
@@ -375,8 +378,8 @@ Partial Class frmConfig
         Me.AutoScaleDimensions = New System.Drawing.SizeF(8.0!, 16.0!)
         Me.AutoScaleMode = System.Windows.Forms.AutoScaleMode.Font
         Me.ClientSize = New System.Drawing.Size(670, 374)
-        Me.Controls.Add(Me.lbltxtTimerInterval)
-        Me.Controls.Add(Me.txtTimerInterval)
+        Me.Controls.Add(Me.lblnumTimerInterval)
+        Me.Controls.Add(Me.numTimerInterval)
         Me.Controls.Add(Me.lbltxtBackOpacity)
         Me.Controls.Add(Me.txtBackOpacity)
         Me.Controls.Add(Me.lblbtnBackColor)
@@ -417,13 +420,14 @@ Partial Class frmConfig
         Me.MaximizeBox = False
         Me.Name = "frmConfig"
         Me.Text = "TETRAinfo Einstellungen"
+        CType(Me.numTimerInterval, System.ComponentModel.ISupportInitialize).EndInit()
         Me.ResumeLayout(False)
         Me.PerformLayout()
 
     End Sub
 
-    Friend WithEvents lbltxtTimerInterval As Label
-    Friend WithEvents txtTimerInterval As TextBox
+    Friend WithEvents lblnumTimerInterval As Label
+    Friend WithEvents numTimerInterval As NumericUpDown
     Friend WithEvents lbltxtBackOpacity As Label
     Friend WithEvents txtBackOpacity As TextBox
     Friend WithEvents lblbtnBackColor As Label

@@ -11,7 +11,7 @@ Public Class frmConfig
 
     Public Sub ShowValues()
         With frmMiniT
-            txtTimerInterval.Text = .cfgTimerInterval.ToString
+            numTimerInterval.Value = .cfgTimerInterval
             txtBackOpacity.Text = CInt(.cfgBackOpacity * 100).ToString
             btnBackColor.BackColor = .cfgBackColor
             btnForeColor.BackColor = .cfgForeColor
@@ -59,7 +59,7 @@ Public Class frmConfig
     ''' </summary>
     Public Sub ApplyValues()
         With frmMiniT
-            .cfgTimerInterval = Val(txtTimerInterval.Text)
+            .cfgTimerInterval = numTimerInterval.Value
             .cfgBackOpacity = Val(txtBackOpacity.Text) / 100
             .cfgBackColor = btnBackColor.BackColor
             .cfgForeColor = btnForeColor.BackColor
