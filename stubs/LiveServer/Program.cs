@@ -1,11 +1,12 @@
 // Stand-in for the live server that both programs connect to, which cannot be had here. It serves,
 // on 127.0.0.1 (plain or TLS), the WebSocket feeds the programs ask for:
-//   /live.json      every line read from standard input (or from --feed FILE) as one text frame;
+//   /live.json      every line read from standard input as one text frame;
 //                   a ping every few seconds; pings and pongs from the client are printed.
 //   /stream.low.N   the WAV file given with --streamN (8 kHz, 8-bit, mono PCM), in blocks of
-//                   800 bytes (0.1 s), each one binary frame of raw Deflate, paced in real time.
+//                   800 bytes (0.1 s), each one binary frame of raw Deflate, paced in real time:
+//                   each block is sent once its 0.1 s has passed, as a live source would.
 // A standard-input line "close" closes every client's connection; "ping" pings at once.
-// Usage: LiveServer PORT [--tls [--cert FILE.pem]] [--feed FILE] [--stream1 A.wav] [--stream2 B.wav]
+// Usage: LiveServer PORT [--tls [--cert FILE.pem]] [--stream1 A.wav] [--stream2 B.wav]
 //                        [--ping SECONDS between pings, 0 for none; 5 if not given]
 using System.IO.Compression;
 using System.Net;
@@ -117,8 +118,6 @@ async Task Serve(TcpClient tcp)
         lock (client) stream.Write(answer);
         lock (clients) clients.Add(client);
 
-        if (client.Path.StartsWith("/live.json") && options.TryGetValue("--feed", out var feed))
-            _ = Task.Run(async () => { foreach (var l in File.ReadAllLines(feed)) { await Task.Delay(1000); client.Send(0x1, Encoding.UTF8.GetBytes(l)); } });
         if (client.Path.StartsWith("/stream.low.") && options.TryGetValue("--stream" + client.Path.Substring(12, 1), out var wav))
             _ = Task.Run(() => SendWave(client, wav));
 
@@ -140,7 +139,7 @@ async Task Serve(TcpClient tcp)
     Console.WriteLine("disconnected " + client.Path);
 }
 
-// Sends the samples after the WAV header, 800 bytes (0.1 s) a frame, each deflated.
+// Sends the samples after the WAV header, 800 bytes (0.1 s) a frame, each deflated, at the end of its 0.1 s.
 async Task SendWave(Client client, string file)
 {
     byte[] wave = File.ReadAllBytes(file);
@@ -150,12 +149,12 @@ async Task SendWave(Client client, string file)
     var clock = System.Diagnostics.Stopwatch.StartNew();
     for (int at = data + 8, n = 0; at < end && client.Tcp.Connected; at += 800, n++)
     {
+        int wait = (n + 1) * 100 - (int)clock.ElapsedMilliseconds;
+        if (wait > 0) await Task.Delay(wait);
         var packed = new MemoryStream();
         using (var deflate = new DeflateStream(packed, CompressionMode.Compress, true))
             deflate.Write(wave, at, Math.Min(800, end - at));
         client.Send(0x2, packed.ToArray());
-        int wait = (n + 1) * 100 - (int)clock.ElapsedMilliseconds;
-        if (wait > 0) await Task.Delay(wait);
     }
 }
 
