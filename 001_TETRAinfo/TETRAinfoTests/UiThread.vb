@@ -6,20 +6,10 @@ Imports System.Threading
 ''' </summary>
 Public Module UiThread
     Private Host As Form
-    Private Declare Function XOpenDisplay Lib "libX11.so.6" (Name As IntPtr) As IntPtr
-    Private Declare Function XCloseDisplay Lib "libX11.so.6" (Display As IntPtr) As Integer
 
     Public Sub Run(Action As Action)
         If Host Is Nothing Then
             Dim Ready As New ManualResetEvent(False)
-            ' Now and then (about one test process in 25) WinForms' first opening of the display
-            ' failed, and a failure there is for good: the UI thread ended and the tests hung. The
-            ' display is opened here first, and tried again until it opens.
-            For Attempt As Integer = 1 To 50
-                Dim Display As IntPtr = XOpenDisplay(IntPtr.Zero)
-                If Display <> IntPtr.Zero Then XCloseDisplay(Display) : Exit For
-                Thread.Sleep(100)
-            Next
             Dim T As New Thread(Sub()
                                     Host = New Form
                                     Dim H = Host.Handle
