@@ -105,6 +105,8 @@ Public Class BannerBehaviourTests
                          Assert.Equal(12199, TETRAinfo.My.MySettings.Default.UDPPort2)
                          Assert.Equal(Color.FromArgb(9, 8, 7).ToArgb, TETRAinfo.My.MyProject.Forms.frmBack.BackColor.ToArgb)
 
+                         ' A datagram that is no JSON is skipped, and the second port still listens.
+                         BannerTests.SendUdp(12199, "1Hallo")
                          BannerTests.SendUdp(12199, BannerTests.Msg("Lok 5", "Zug 1", "Port zwei"))
                          Assert.True(UiThread.WaitFor(Function() F.lbl1.Text.StartsWith("Lok 5 * Port zwei")), F.lbl1.Text)
                          Assert.Equal(Color.FromArgb(0, 128, 255).ToArgb, F.pbColor.BackColor.ToArgb)

@@ -36,11 +36,13 @@ Public Class BannerTests
                          Assert.True(F.Visible)
                          Assert.EndsWith(" Florian 1 * Hallo", F.notifyIcon1.Text)
 
-                         ' GPS reports and datagrams without the leading "1" are not shown; the
-                         ' message after them is, with the group name and the other key's colour.
+                         ' GPS reports, datagrams without the leading "1" and one that is no JSON are
+                         ' not shown; the message after them is, with the group name and the other
+                         ' key's colour.
                          S.ShowGSSIname = True
                          SendUdp(F.UDPPort, Msg("Florian 2", "Gruppe West", "SDS: GPS: 52.1 13.4"))
                          SendUdp(F.UDPPort, Msg("Florian 3", "Gruppe West", "Zwei").Substring(1))
+                         SendUdp(F.UDPPort, "1Hallo")
                          SendUdp(F.UDPPort, Msg("Florian 4", "Gruppe West", "Drei"))
                          Assert.True(UiThread.WaitFor(Function() F.lbl1.Text = "Florian 4 * Drei [Gruppe West]"), F.lbl1.Text)
                          Assert.Equal(Color.Green.ToArgb, F.pbColor.BackColor.ToArgb)

@@ -149,39 +149,45 @@ Public Class frmMiniT
             Dim receiveBytes As Byte() = UCl.EndReceive(ar, s.e)
             Dim message As String = Encoding.UTF8.GetString(receiveBytes)
 
-            ' Only datagrams that begin with "1" are handled. Everything after that character is
-            ' handed to TETRAnetlite.
-            If message.StartsWith("1") Then
-                Dim ht As New TETRAnetlite
-                ht.Deserialize = message.Substring(1)
-                ' GPS reports sent as SDS are never shown.
-                If Not ht.Text.StartsWith("SDS: GPS:") Then
-                    Dim T As New TextPlus
+            ' A datagram that cannot be read or shown is skipped, and the listener is still re-armed
+            ' below.
+            Try
+                ' Only datagrams that begin with "1" are handled. Everything after that character is
+                ' handed to TETRAnetlite.
+                If message.StartsWith("1") Then
+                    Dim ht As New TETRAnetlite
+                    ht.Deserialize = message.Substring(1)
+                    ' GPS reports sent as SDS are never shown.
+                    If Not ht.Text.StartsWith("SDS: GPS:") Then
+                        Dim T As New TextPlus
 
-                    notifyIcon1.Text = TrayText(Now.ToString("HH:mm:ss") & " " & ht.SrcISSIname & " * " & ht.Text)
-                    T.Text = ht.SrcISSIname & " * " & ht.Text
-                    If My.Settings.ShowGSSIname Then
-                        T.Text = ht.SrcISSIname & " * " & ht.Text & " [" & ht.GSSIname & "]"
+                        notifyIcon1.Text = TrayText(Now.ToString("HH:mm:ss") & " " & ht.SrcISSIname & " * " & ht.Text)
+                        T.Text = ht.SrcISSIname & " * " & ht.Text
+                        If My.Settings.ShowGSSIname Then
+                            T.Text = ht.SrcISSIname & " * " & ht.Text & " [" & ht.GSSIname & "]"
+                        End If
+
+                        ' Key4 is checked first and Key1 last, so when several keys match, Key1's
+                        ' colour wins. An empty key text is skipped because Contains("") is always
+                        ' true.
+                        If My.Settings.Key4Text <> "" Then If ht.GSSIname.Contains(My.Settings.Key4Text) Then T.pbColor = My.Settings.Key4Color
+
+                        If My.Settings.Key3Text <> "" Then If ht.GSSIname.Contains(My.Settings.Key3Text) Then T.pbColor = My.Settings.Key3Color
+
+                        If My.Settings.Key2Text <> "" Then If ht.GSSIname.Contains(My.Settings.Key2Text) Then T.pbColor = My.Settings.Key2Color
+
+                        If My.Settings.Key1Text <> "" Then If ht.GSSIname.Contains(My.Settings.Key1Text) Then T.pbColor = My.Settings.Key1Color
+
+                        ' ShowText activates the banner. The previous foreground window is put back
+                        ' afterwards so the user's focus is not taken.
+                        Dim middle As IntPtr = GetForegroundWindow()
+                        ShowText(T)
+                        SetForegroundWindow(middle)
                     End If
-
-                    ' Key4 is checked first and Key1 last, so when several keys match, Key1's
-                    ' colour wins. An empty key text is skipped because Contains("") is always
-                    ' true.
-                    If My.Settings.Key4Text <> "" Then If ht.GSSIname.Contains(My.Settings.Key4Text) Then T.pbColor = My.Settings.Key4Color
-
-                    If My.Settings.Key3Text <> "" Then If ht.GSSIname.Contains(My.Settings.Key3Text) Then T.pbColor = My.Settings.Key3Color
-
-                    If My.Settings.Key2Text <> "" Then If ht.GSSIname.Contains(My.Settings.Key2Text) Then T.pbColor = My.Settings.Key2Color
-
-                    If My.Settings.Key1Text <> "" Then If ht.GSSIname.Contains(My.Settings.Key1Text) Then T.pbColor = My.Settings.Key1Color
-
-                    ' ShowText activates the banner. The previous foreground window is put back
-                    ' afterwards so the user's focus is not taken.
-                    Dim middle As Long = GetForegroundWindow()
-                    ShowText(T)
-                    SetForegroundWindow(middle)
                 End If
-            End If
+            Catch ex As Exception
+
+            End Try
 
             ' Re-arms the listener. Each BeginReceive delivers only one datagram.
             s = New UdpState()
@@ -203,31 +209,36 @@ Public Class frmMiniT
             Dim receiveBytes As Byte() = UCl2.EndReceive(ar, s.e)
             Dim message As String = Encoding.UTF8.GetString(receiveBytes)
 
-            If message.StartsWith("1") Then
-                Dim ht As New TETRAnetlite
-                ht.Deserialize = message.Substring(1)
-                If Not ht.Text.StartsWith("SDS: GPS:") Then
+            ' As in UDPReceive, a datagram that cannot be read or shown is skipped.
+            Try
+                If message.StartsWith("1") Then
+                    Dim ht As New TETRAnetlite
+                    ht.Deserialize = message.Substring(1)
+                    If Not ht.Text.StartsWith("SDS: GPS:") Then
 
-                    notifyIcon1.Text = TrayText(Now.ToString("HH:mm:ss") & " " & ht.SrcISSIname & " * " & ht.Text)
-                    Dim T As New TextPlus
-                    T.Text = ht.SrcISSIname & " * " & ht.Text
-                    If My.Settings.ShowGSSIname Then
-                        T.Text = ht.SrcISSIname & " * " & ht.Text & " [" & ht.GSSIname & "]"
+                        notifyIcon1.Text = TrayText(Now.ToString("HH:mm:ss") & " " & ht.SrcISSIname & " * " & ht.Text)
+                        Dim T As New TextPlus
+                        T.Text = ht.SrcISSIname & " * " & ht.Text
+                        If My.Settings.ShowGSSIname Then
+                            T.Text = ht.SrcISSIname & " * " & ht.Text & " [" & ht.GSSIname & "]"
+                        End If
+
+                        If My.Settings.Key4Text <> "" Then If ht.GSSIname.Contains(My.Settings.Key4Text) Then T.pbColor = My.Settings.Key4Color
+
+                        If My.Settings.Key3Text <> "" Then If ht.GSSIname.Contains(My.Settings.Key3Text) Then T.pbColor = My.Settings.Key3Color
+
+                        If My.Settings.Key2Text <> "" Then If ht.GSSIname.Contains(My.Settings.Key2Text) Then T.pbColor = My.Settings.Key2Color
+
+                        If My.Settings.Key1Text <> "" Then If ht.GSSIname.Contains(My.Settings.Key1Text) Then T.pbColor = My.Settings.Key1Color
+
+                        Dim middle As IntPtr = GetForegroundWindow()
+                        ShowText(T)
+                        SetForegroundWindow(middle)
                     End If
-
-                    If My.Settings.Key4Text <> "" Then If ht.GSSIname.Contains(My.Settings.Key4Text) Then T.pbColor = My.Settings.Key4Color
-
-                    If My.Settings.Key3Text <> "" Then If ht.GSSIname.Contains(My.Settings.Key3Text) Then T.pbColor = My.Settings.Key3Color
-
-                    If My.Settings.Key2Text <> "" Then If ht.GSSIname.Contains(My.Settings.Key2Text) Then T.pbColor = My.Settings.Key2Color
-
-                    If My.Settings.Key1Text <> "" Then If ht.GSSIname.Contains(My.Settings.Key1Text) Then T.pbColor = My.Settings.Key1Color
-
-                    Dim middle As Long = GetForegroundWindow()
-                    ShowText(T)
-                    SetForegroundWindow(middle)
                 End If
-            End If
+            Catch ex As Exception
+
+            End Try
 
             s = New UdpState()
             UCl2.BeginReceive(New AsyncCallback(AddressOf UDPReceive2), s)
@@ -310,8 +321,8 @@ Public Class frmMiniT
         Timer1.Enabled = True
     End Sub
 
-    Public Declare Function GetForegroundWindow Lib "user32" () As Long   ' To get the handle of the current foreground window
-    Public Declare Function SetForegroundWindow Lib "user32" (ByVal hWnd As Long) As Long     ' To get focus to the window of the given handle
+    Public Declare Function GetForegroundWindow Lib "user32" () As IntPtr   ' To get the handle of the current foreground window
+    Public Declare Function SetForegroundWindow Lib "user32" (ByVal hWnd As IntPtr) As Boolean     ' To get focus to the window of the given handle
 
     ''' <summary>
     ''' Restacks the two forms when focus arrives, but only while the mouse is outside the banner.
@@ -502,8 +513,9 @@ Public Class frmMiniT
     ''' </summary>
     Public Sub SaveConfig(Filename As String)
         If Filename = "" Then Filename = "TETRAinfo.cfg"
+        Dim sw As StreamWriter = Nothing
         Try
-            Dim sw As New StreamWriter(Filename, False, Encoding.Default)
+            sw = New StreamWriter(Filename, False, Encoding.Default)
 
             sw.WriteLine("TETRAinfo Konfigurationsdatei - gespeichert am " & Now.ToString("dd.MM.yyyy HH:mm:ss"))
             sw.WriteLine("---------------")
@@ -561,7 +573,8 @@ Public Class frmMiniT
             sw.Dispose()
             MessageBox.Show("Konfiguratiosdaten in Datei TETRAinfo.cfg gespeichert!", "TETRAinfo", MessageBoxButtons.OK, MessageBoxIcon.Information)
         Catch ex As Exception
-
+            If sw IsNot Nothing Then sw.Dispose()
+            MessageBox.Show("Konfigurationsdaten nicht gespeichert: " & ex.Message, "TETRAinfo", MessageBoxButtons.OK, MessageBoxIcon.Error)
         End Try
     End Sub
 
@@ -1164,7 +1177,7 @@ Public Class frmMiniT
             ' A radioID outside 0 to 8 throws here, and the Catch drops the message.
             T.pbColor = TCgeraet(CC.radioID).BackColor
 
-            Dim middle As Long = GetForegroundWindow()
+            Dim middle As IntPtr = GetForegroundWindow()
             ShowText(T)
             SetForegroundWindow(middle)
         Catch ex As Exception
@@ -1190,7 +1203,7 @@ Public Class frmMiniT
 
             T.pbColor = TCgeraet(CC.radioID).BackColor
 
-            Dim middle As Long = GetForegroundWindow()
+            Dim middle As IntPtr = GetForegroundWindow()
             ShowText(T)
             SetForegroundWindow(middle)
         Catch ex As Exception
@@ -1216,7 +1229,7 @@ Public Class frmMiniT
 
             T.pbColor = TCgeraet(CC.radioID).BackColor
 
-            Dim middle As Long = GetForegroundWindow()
+            Dim middle As IntPtr = GetForegroundWindow()
             ShowText(T)
             SetForegroundWindow(middle)
         Catch ex As Exception
@@ -1274,7 +1287,7 @@ Public Class frmMiniT
             If TCServer <> "" And TCPort > 0 Then
                 If TCSSL Then
 
-                    If TCCl IsNot Nothing Then TCCl = Nothing
+                    If TCCl IsNot Nothing Then TCCl.Disconnect() : TCCl = Nothing
 
                     ' A new client is only created on this tick. It connects on the next tick.
                     If TCClS1 Is Nothing Then
@@ -1310,7 +1323,7 @@ Public Class frmMiniT
 
                 Else
 
-                    If TCClS1 IsNot Nothing Then TCClS1 = Nothing
+                    If TCClS1 IsNot Nothing Then TCClS1.Disconnect() : TCClS1 = Nothing
 
                     If TCCl Is Nothing Then
                         TCCl = New TCPClientAHK

@@ -1,11 +1,14 @@
 /* Stand-in for Windows' user32.dll, which does not exist under Mono on Linux: the two calls that
  * frmMiniT declares. There is no window manager focus to query here, so GetForegroundWindow
- * returns the handle last given to SetForegroundWindow (0 at first). */
-static long long foreground = 0;
+ * returns the handle last given to SetForegroundWindow (0 at first). Handles are pointer-sized,
+ * and SetForegroundWindow returns a 32-bit BOOL, as in Windows. */
+#include <stdint.h>
 
-long long GetForegroundWindow(void) { return foreground; }
+static intptr_t foreground = 0;
 
-long long SetForegroundWindow(long long hWnd)
+intptr_t GetForegroundWindow(void) { return foreground; }
+
+int SetForegroundWindow(intptr_t hWnd)
 {
     foreground = hWnd;
     return 1;
