@@ -42,6 +42,11 @@ Public Class BannerBehaviourTests
 
                              Assert.True(UiThread.WaitFor(Function() Not F.Visible, 5))
                              Assert.False(TETRAinfo.My.MyProject.Forms.frmBack.Visible)
+                             ' Once hidden, it is not faded again at each interval, which held the UI.
+                             F.Timer1.Interval = 50
+                             Dim Start As Date = Now
+                             UiThread.WaitFor(Function() False, 0.5)
+                             Assert.True(Now.Subtract(Start).TotalSeconds < 0.9, Now.Subtract(Start).ToString)
 
                              ' The tray menu's "Anzeigen" shows it again.
                              F.mniShow.PerformClick()

@@ -760,8 +760,9 @@ Public Class frmMiniT
 
     Private Sub Timer1_Tick(sender As Object, e As EventArgs) Handles Timer1.Tick
         ' No fade while the config window is open. An interval of 998000 ms or more keeps the
-        ' banner up for good.
-        If Not frmConfig.Visible And cfgTimerInterval < 998000 Then FadeOut(1000)
+        ' banner up for good. The timer stops with the fade, so the hidden banner is not faded
+        ' again at each interval; ShowText and ShowForm start it again.
+        If Not frmConfig.Visible And cfgTimerInterval < 998000 Then Timer1.Enabled = False : FadeOut(1000)
     End Sub
 
     Private Sub frmMiniT_KeyDown(sender As Object, e As KeyEventArgs) Handles Me.KeyDown
