@@ -235,9 +235,7 @@ public class Form1 : Form
             int num = WaveIn.DeviceCount - 1;
             for (int i = 0; i <= num; i++)
             {
-                TextBox textBox = txtDev;
-                TextBox textBox2 = textBox;
-                textBox.Text = textBox2.Text + i.ToString() + "=" + WaveIn.GetCapabilities(i).ProductName + " (" + Conversions.ToString(WaveIn.GetCapabilities(i).Channels) + " Ch)\r\n";
+                txtDev.Text += i.ToString() + "=" + WaveIn.GetCapabilities(i).ProductName + " (" + WaveIn.GetCapabilities(i).Channels.ToString() + " Ch)\r\n";
             }
             List<NAudio.CoreAudioApi.MMDevice> dataSource = new NAudio.CoreAudioApi.MMDeviceEnumerator().EnumerateAudioEndPoints(NAudio.CoreAudioApi.DataFlow.Capture, NAudio.CoreAudioApi.DeviceState.Active).ToList();
             comboWasapiDevices.DataSource = dataSource;
@@ -533,15 +531,10 @@ public class Form1 : Form
         }
         try
         {
-            TextBox textBox = txtDev;
-            TextBox textBox2 = textBox;
-            textBox.Text = "Getrennt!\r\n" + textBox2.Text;
+            txtDev.Text = "Getrennt!\r\n" + txtDev.Text;
         }
-        catch (Exception ex)
+        catch (Exception)
         {
-            ProjectData.SetProjectError(ex);
-            Exception ex2 = ex;
-            ProjectData.ClearProjectError();
         }
     }
 
@@ -570,11 +563,8 @@ public class Form1 : Form
             }
             Audio_Test2.My.MyProject.Application.DoEvents();
         }
-        catch (Exception ex)
+        catch (Exception)
         {
-            ProjectData.SetProjectError(ex);
-            Exception ex2 = ex;
-            ProjectData.ClearProjectError();
         }
     }
 
@@ -659,15 +649,10 @@ public class Form1 : Form
         }
         try
         {
-            TextBox textBox = txtDev;
-            TextBox textBox2 = textBox;
-            textBox.Text = "Getrennt2!\r\n" + textBox2.Text;
+            txtDev.Text = "Getrennt2!\r\n" + txtDev.Text;
         }
-        catch (Exception ex)
+        catch (Exception)
         {
-            ProjectData.SetProjectError(ex);
-            Exception ex2 = ex;
-            ProjectData.ClearProjectError();
         }
     }
 
@@ -693,11 +678,8 @@ public class Form1 : Form
             }
             Audio_Test2.My.MyProject.Application.DoEvents();
         }
-        catch (Exception ex)
+        catch (Exception)
         {
-            ProjectData.SetProjectError(ex);
-            Exception ex2 = ex;
-            ProjectData.ClearProjectError();
         }
     }
 
