@@ -8,9 +8,7 @@ using System.IO;
 using System.IO.Compression;
 using System.Linq;
 using System.Windows.Forms;
-using System.Threading;
 using NAudio.Wave;
-using System.Runtime.InteropServices;
 using Microsoft.VisualBasic;
 using System.Diagnostics;
 using Microsoft.VisualBasic.CompilerServices;
@@ -261,17 +259,17 @@ public class Form1 : Form
         {
             // Half the recorded byte count minus one is the last index per channel; an odd byte
             // count drops the trailing byte because rounding keeps only whole left/right pairs.
-            double num = (double)e.BytesRecorded / 2.0 - 1.0;
+            double num = e.BytesRecorded / 2.0 - 1.0;
             byte[] array = new byte[(int)Math.Round(num) + 1];
             byte[] array2 = new byte[(int)Math.Round(num) + 1];
-            int num2 = (int)Math.Round((double)e.BytesRecorded / 2.0 - 1.0);
+            int num2 = (int)Math.Round(e.BytesRecorded / 2.0 - 1.0);
             for (int i = 0; i <= num2; i++)
             {
                 // Even bytes of the interleaved stereo buffer go to channel 0 and odd bytes to
                 // channel 1; with 8-bit samples each byte is one sample, so an 800-byte buffer
                 // yields 400 bytes per channel.
-                array[i] = e.Buffer[checked(i * 2)];
-                array2[i] = e.Buffer[checked(i * 2 + 1)];
+                array[i] = e.Buffer[i * 2];
+                array2[i] = e.Buffer[i * 2 + 1];
             }
             waveFileL.Write(array, 0, array.Length);
             waveFileR.Write(array2, 0, array2.Length);
@@ -282,7 +280,7 @@ public class Form1 : Form
 
     public void WriteWav(byte[] b)
     {
-        if (base.InvokeRequired)
+        if (InvokeRequired)
         {
             delWriteWav method = new delWriteWav(WriteWav);
             object[] args = new object[1] { b };
@@ -400,13 +398,10 @@ public class Form1 : Form
             int num = by.Length / 2 - 1;
             for (int i = 0; i <= num; i++)
             {
-                checked
-                {
-                    // Only every second sample is drawn, so a 400-sample channel buffer spans 200
-                    // pixel columns. Unsigned 8-bit audio centres on 128, and dividing the offset
-                    // by 3 keeps the line within roughly 42±43 pixels.
-                    graphics.DrawLine(pen, i, 42 - (by[i * 2] - 128) / 3, i, 43 + (by[i * 2] - 128) / 3);
-                }
+                // Only every second sample is drawn, so a 400-sample channel buffer spans 200
+                // pixel columns. Unsigned 8-bit audio centres on 128, and dividing the offset
+                // by 3 keeps the line within roughly 42±43 pixels.
+                graphics.DrawLine(pen, i, 42 - (by[i * 2] - 128) / 3, i, 43 + (by[i * 2] - 128) / 3);
             }
         }
         pb0.Image = image;
@@ -422,10 +417,7 @@ public class Form1 : Form
             int num = by.Length / 2 - 1;
             for (int i = 0; i <= num; i++)
             {
-                checked
-                {
-                    graphics.DrawLine(pen, i, 42 - (by[i * 2] - 128) / 3, i, 43 + (by[i * 2] - 128) / 3);
-                }
+                graphics.DrawLine(pen, i, 42 - (by[i * 2] - 128) / 3, i, 43 + (by[i * 2] - 128) / 3);
             }
         }
         pb1.Image = image;
@@ -435,7 +427,7 @@ public class Form1 : Form
     {
         // Receive events come from a background thread; the call is marshalled to the UI thread
         // before any label, provider or buffer field is touched.
-        if (base.InvokeRequired)
+        if (InvokeRequired)
         {
             delRecDataTC1 method = new delRecDataTC1(RecDataTC1);
             object[] args = new object[1] { Data };
@@ -472,14 +464,14 @@ public class Form1 : Form
                 {
                     // The frame is cut off before decoding, so a failing Decompress throws with
                     // the buffer already advanced.
-                    Data = Data.Substring(checked((int)wSSMsgClass.PacketLen));
+                    Data = Data.Substring((int)wSSMsgClass.PacketLen);
                     byte[] array = Decompress(wSSMsgClass.Data);
                     B1 += array.Length;
                     T1 += wSSMsgClass.Data.Length;
                     // The label shows compressed bytes as a percentage of decompressed bytes, e.g.
                     // 400 received for 1600 decoded gives 25.000. With B1 still zero the division
                     // yields infinity or NaN instead of throwing.
-                    Label1.Text = Strings.Format((double)T1 / (double)B1 * 100.0, "00.000");
+                    Label1.Text = Strings.Format((double)T1 / B1 * 100.0, "00.000");
                     if (PlayStarted)
                     {
                         // An empty buffer means playback has run dry, so one block of silence is
@@ -498,18 +490,18 @@ public class Form1 : Form
                 }
                 if (wSSMsgClass.Type == 1)
                 {
-                    Data = Data.Substring(checked((int)wSSMsgClass.PacketLen));
+                    Data = Data.Substring((int)wSSMsgClass.PacketLen);
                 }
                 if (wSSMsgClass.Type == 0 || wSSMsgClass.Type > 2)
                 {
-                    Data = Data.Substring(checked((int)wSSMsgClass.PacketLen));
+                    Data = Data.Substring((int)wSSMsgClass.PacketLen);
                 }
             }
             // DoEvents lets the UI repaint during long bursts, but can re-enter this handler
             // through a queued Invoke while Data is still being parsed.
-            Audio_Test2.My.MyProject.Application.DoEvents();
+            My.MyProject.Application.DoEvents();
         }
-        while (new decimal(wSSMsgClass.PacketLen) < new decimal(num));
+        while (wSSMsgClass.PacketLen < num);
         // Whatever is left after the loop is kept as the start of the next chunk.
         RecDataOffenTCAudioCl1 = Data;
         // A remainder over 3200 characters is treated as unrecoverable and thrown away, so parsing
@@ -522,7 +514,7 @@ public class Form1 : Form
 
     private void ClientDisConnectedTC1(string Why)
     {
-        if (base.InvokeRequired)
+        if (InvokeRequired)
         {
             delClientDisConnectedTC1 method = new delClientDisConnectedTC1(ClientDisConnectedTC1);
             object[] args = new object[1] { Why };
@@ -540,7 +532,7 @@ public class Form1 : Form
 
     private void ClientConnectedTC1(string IP, int Port)
     {
-        if (base.InvokeRequired)
+        if (InvokeRequired)
         {
             delClientConnectedTC1 method = new delClientConnectedTC1(ClientConnectedTC1);
             object[] args = new object[2] { IP, Port };
@@ -552,7 +544,7 @@ public class Form1 : Form
             string text = "/stream.low.1?dev=1";
             // Once the TCP connection is up, a WebSocket upgrade request for stream 1 is sent; its
             // User-Agent carries the application's major, minor and build version.
-            string text2 = "GET " + text + " HTTP/1.1\r\nUser-Agent: TETRAcontrol Test v" + Audio_Test2.My.MyProject.Application.Info.Version.Major.ToString() + "." + Audio_Test2.My.MyProject.Application.Info.Version.Minor.ToString() + "." + Audio_Test2.My.MyProject.Application.Info.Version.Build.ToString() + "\r\n";
+            string text2 = "GET " + text + " HTTP/1.1\r\nUser-Agent: TETRAcontrol Test v" + My.MyProject.Application.Info.Version.Major.ToString() + "." + My.MyProject.Application.Info.Version.Minor.ToString() + "." + My.MyProject.Application.Info.Version.Build.ToString() + "\r\n";
             text2 += "Cookie: UserKey=<USER_KEY>\r\n";
             // Version 13 and a fixed key form the upgrade headers; the reply is only checked for
             // Sec-WebSocket-Accept, not validated against the key.
@@ -561,7 +553,7 @@ public class Form1 : Form
             {
                 TCAudioCl1.SendData(text2);
             }
-            Audio_Test2.My.MyProject.Application.DoEvents();
+            My.MyProject.Application.DoEvents();
         }
         catch (Exception)
         {
@@ -570,7 +562,7 @@ public class Form1 : Form
 
     private void RecDataTC2(string Data)
     {
-        if (base.InvokeRequired)
+        if (InvokeRequired)
         {
             delRecDataTC2 method = new delRecDataTC2(RecDataTC2);
             object[] args = new object[1] { Data };
@@ -600,11 +592,11 @@ public class Form1 : Form
             {
                 if (wSSMsgClass.Type == 2)
                 {
-                    Data = Data.Substring(checked((int)wSSMsgClass.PacketLen));
+                    Data = Data.Substring((int)wSSMsgClass.PacketLen);
                     byte[] array = Decompress(wSSMsgClass.Data);
                     B2 += array.Length;
                     T2 += wSSMsgClass.Data.Length;
-                    Label2.Text = Strings.Format((double)T2 / (double)B2 * 100.0, "00.000");
+                    Label2.Text = Strings.Format((double)T2 / B2 * 100.0, "00.000");
                     if (PlayStarted)
                     {
                         if (waveProvider2.BufferedBytes == 0)
@@ -620,16 +612,16 @@ public class Form1 : Form
                 }
                 if (wSSMsgClass.Type == 1)
                 {
-                    Data = Data.Substring(checked((int)wSSMsgClass.PacketLen));
+                    Data = Data.Substring((int)wSSMsgClass.PacketLen);
                 }
                 if (wSSMsgClass.Type == 0 || wSSMsgClass.Type > 2)
                 {
-                    Data = Data.Substring(checked((int)wSSMsgClass.PacketLen));
+                    Data = Data.Substring((int)wSSMsgClass.PacketLen);
                 }
             }
-            Audio_Test2.My.MyProject.Application.DoEvents();
+            My.MyProject.Application.DoEvents();
         }
-        while (new decimal(wSSMsgClass.PacketLen) < new decimal(num));
+        while (wSSMsgClass.PacketLen < num);
         RecDataOffenTCAudioCl2 = Data;
         // Same 3200-character cap on the leftover buffer as channel 1.
         if (RecDataOffenTCAudioCl2.Length > 3200)
@@ -640,7 +632,7 @@ public class Form1 : Form
 
     private void ClientDisConnectedTC2(string Why)
     {
-        if (base.InvokeRequired)
+        if (InvokeRequired)
         {
             delClientDisConnectedTC2 method = new delClientDisConnectedTC2(ClientDisConnectedTC2);
             object[] args = new object[1] { Why };
@@ -658,7 +650,7 @@ public class Form1 : Form
 
     private void ClientConnectedTC2(string IP, int Port)
     {
-        if (base.InvokeRequired)
+        if (InvokeRequired)
         {
             delClientConnectedTC2 method = new delClientConnectedTC2(ClientConnectedTC2);
             object[] args = new object[2] { IP, Port };
@@ -669,14 +661,14 @@ public class Form1 : Form
         {
             // Same handshake as channel 1, but it asks for stream 2.
             string text = "/stream.low.2?dev=2";
-            string text2 = "GET " + text + " HTTP/1.1\r\nUser-Agent: TETRAcontrol Test v" + Audio_Test2.My.MyProject.Application.Info.Version.Major.ToString() + "." + Audio_Test2.My.MyProject.Application.Info.Version.Minor.ToString() + "." + Audio_Test2.My.MyProject.Application.Info.Version.Build.ToString() + "\r\n";
+            string text2 = "GET " + text + " HTTP/1.1\r\nUser-Agent: TETRAcontrol Test v" + My.MyProject.Application.Info.Version.Major.ToString() + "." + My.MyProject.Application.Info.Version.Minor.ToString() + "." + My.MyProject.Application.Info.Version.Build.ToString() + "\r\n";
             text2 += "Cookie: UserKey=<USER_KEY>\r\n";
             text2 += "Sec-WebSocket-Version: 13\r\nSec-WebSocket-Key: 9NjxsMu8zUgv+vz8QjJXaQ==\r\nConnection: keep-alive, Upgrade\r\nUpgrade: websocket\r\n\r\n";
             if (TCAudioCl2.IsConnected)
             {
                 TCAudioCl2.SendData(text2);
             }
-            Audio_Test2.My.MyProject.Application.DoEvents();
+            My.MyProject.Application.DoEvents();
         }
         catch (Exception)
         {
