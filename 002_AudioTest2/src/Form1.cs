@@ -190,24 +190,23 @@ public class Form1 : Form
         newWave.DataAvailable += new EventHandler<WaveInEventArgs>(this.waveIn_DataAvailable);
         _ = (NAudio.CoreAudioApi.MMDevice)comboWasapiDevices.SelectedItem;
         _ = WaveIn.GetCapabilities(0).ToString();
-        int num = 0;
-        int num2 = WaveIn.DeviceCount - 1;
+        int device = 0;
         // The combo box lists Core Audio endpoints while recording uses WaveIn indices, so the two
         // are matched by product-name prefix. The last match wins, and with no match device 0 is
         // used.
-        for (int i = 0; i <= num2; i++)
+        for (int i = 0; i < WaveIn.DeviceCount; i++)
         {
             if (comboWasapiDevices.SelectedItem.ToString().StartsWith(WaveIn.GetCapabilities(i).ProductName))
             {
-                num = i;
+                device = i;
             }
         }
-        LblDev.Text = "Dev " + num.ToString();
-        LblDev1.Text = "Dev " + num.ToString();
-        txtDev.Text = "Aufnahme Gerät: " + num.ToString() + "\r\n" + txtDev.Text;
-        newWave.DeviceNumber = num;
-        waveFileL = new WaveFileWriter("TestL_Dev" + num.ToString() + "_Ch0.wav", new WaveFormat(8000, 8, 1));
-        waveFileR = new WaveFileWriter("TestR_Dev" + num.ToString() + "_Ch1.wav", new WaveFormat(8000, 8, 1));
+        LblDev.Text = "Dev " + device.ToString();
+        LblDev1.Text = "Dev " + device.ToString();
+        txtDev.Text = "Aufnahme Gerät: " + device.ToString() + "\r\n" + txtDev.Text;
+        newWave.DeviceNumber = device;
+        waveFileL = new WaveFileWriter("TestL_Dev" + device.ToString() + "_Ch0.wav", new WaveFormat(8000, 8, 1));
+        waveFileR = new WaveFileWriter("TestR_Dev" + device.ToString() + "_Ch1.wav", new WaveFormat(8000, 8, 1));
         newWave.StartRecording();
     }
 
@@ -230,8 +229,7 @@ public class Form1 : Form
         // zero.
         if (version.Major >= 6)
         {
-            int num = WaveIn.DeviceCount - 1;
-            for (int i = 0; i <= num; i++)
+            for (int i = 0; i < WaveIn.DeviceCount; i++)
             {
                 txtDev.Text += i.ToString() + "=" + WaveIn.GetCapabilities(i).ProductName + " (" + WaveIn.GetCapabilities(i).Channels.ToString() + " Ch)\r\n";
             }
@@ -243,8 +241,7 @@ public class Form1 : Form
             B2 = 0L;
             T2 = 0L;
             // Every byte is set to 128, the zero level of unsigned 8-bit PCM.
-            int num2 = Silence.Length - 1;
-            for (int j = 0; j <= num2; j++)
+            for (int j = 0; j < Silence.Length; j++)
             {
                 Silence[j] = 128;
             }
@@ -259,22 +256,21 @@ public class Form1 : Form
         {
             // Half the recorded byte count minus one is the last index per channel; an odd byte
             // count drops the trailing byte because rounding keeps only whole left/right pairs.
-            double num = e.BytesRecorded / 2.0 - 1.0;
-            byte[] array = new byte[(int)Math.Round(num) + 1];
-            byte[] array2 = new byte[(int)Math.Round(num) + 1];
-            int num2 = (int)Math.Round(e.BytesRecorded / 2.0 - 1.0);
-            for (int i = 0; i <= num2; i++)
+            int last = (int)Math.Round(e.BytesRecorded / 2.0 - 1.0);
+            byte[] left = new byte[last + 1];
+            byte[] right = new byte[last + 1];
+            for (int i = 0; i <= last; i++)
             {
                 // Even bytes of the interleaved stereo buffer go to channel 0 and odd bytes to
                 // channel 1; with 8-bit samples each byte is one sample, so an 800-byte buffer
                 // yields 400 bytes per channel.
-                array[i] = e.Buffer[i * 2];
-                array2[i] = e.Buffer[i * 2 + 1];
+                left[i] = e.Buffer[i * 2];
+                right[i] = e.Buffer[i * 2 + 1];
             }
-            waveFileL.Write(array, 0, array.Length);
-            waveFileR.Write(array2, 0, array2.Length);
-            ArrayToPb0(ref array);
-            ArrayToPb1(ref array2);
+            waveFileL.Write(left, 0, left.Length);
+            waveFileR.Write(right, 0, right.Length);
+            ArrayToPb0(ref left);
+            ArrayToPb1(ref right);
         }
     }
 
@@ -282,9 +278,7 @@ public class Form1 : Form
     {
         if (InvokeRequired)
         {
-            delWriteWav method = new delWriteWav(WriteWav);
-            object[] args = new object[1] { b };
-            Invoke(method, args);
+            Invoke(new delWriteWav(WriteWav), new object[] { b });
         }
     }
 
@@ -344,15 +338,15 @@ public class Form1 : Form
         DeflateStream deflateStream = new DeflateStream(new MemoryStream(bytes), CompressionMode.Decompress, leaveOpen: true);
         // Output is read in 2048-byte chunks until Read returns 0, so any decompressed size is
         // collected.
-        byte[] array = new byte[2048];
+        byte[] buffer = new byte[2048];
         while (true)
         {
-            int num = deflateStream.Read(array, 0, array.Length);
-            if (num <= 0)
+            int read = deflateStream.Read(buffer, 0, buffer.Length);
+            if (read <= 0)
             {
                 break;
             }
-            memoryStream.Write(array, 0, num);
+            memoryStream.Write(buffer, 0, read);
         }
         deflateStream.Close();
         return memoryStream.ToArray();
@@ -372,15 +366,15 @@ public class Form1 : Form
     {
         MemoryStream memoryStream = new MemoryStream();
         GZipStream gZipStream = new GZipStream(new MemoryStream(bytes), CompressionMode.Decompress, leaveOpen: true);
-        byte[] array = new byte[2048];
+        byte[] buffer = new byte[2048];
         while (true)
         {
-            int num = gZipStream.Read(array, 0, array.Length);
-            if (num <= 0)
+            int read = gZipStream.Read(buffer, 0, buffer.Length);
+            if (read <= 0)
             {
                 break;
             }
-            memoryStream.Write(array, 0, num);
+            memoryStream.Write(buffer, 0, read);
         }
         gZipStream.Close();
         return memoryStream.ToArray();
@@ -395,8 +389,7 @@ public class Form1 : Form
         {
             Pen pen = new Pen(Color.Blue, 1f);
             graphics.Clear(Color.LightGray);
-            int num = by.Length / 2 - 1;
-            for (int i = 0; i <= num; i++)
+            for (int i = 0; i < by.Length / 2; i++)
             {
                 // Only every second sample is drawn, so a 400-sample channel buffer spans 200
                 // pixel columns. Unsigned 8-bit audio centres on 128, and dividing the offset
@@ -414,8 +407,7 @@ public class Form1 : Form
         {
             Pen pen = new Pen(Color.Green, 1f);
             graphics.Clear(Color.LightGray);
-            int num = by.Length / 2 - 1;
-            for (int i = 0; i <= num; i++)
+            for (int i = 0; i < by.Length / 2; i++)
             {
                 graphics.DrawLine(pen, i, 42 - (by[i * 2] - 128) / 3, i, 43 + (by[i * 2] - 128) / 3);
             }
@@ -429,9 +421,7 @@ public class Form1 : Form
         // before any label, provider or buffer field is touched.
         if (InvokeRequired)
         {
-            delRecDataTC1 method = new delRecDataTC1(RecDataTC1);
-            object[] args = new object[1] { Data };
-            Invoke(method, args);
+            Invoke(new delRecDataTC1(RecDataTC1), new object[] { Data });
             return;
         }
         // Bytes left over from the previous call are prepended so that a frame split across two
@@ -450,14 +440,14 @@ public class Form1 : Form
         {
             return;
         }
-        int num = Data.Length;
+        int lastLen = Data.Length;
         WSSMsgClass wSSMsgClass;
         do
         {
             // Each pass parses one frame from the front of the buffer; Type -1 leaves the buffer
             // untouched, so the loop ends once PacketLen is no longer below the current length.
             wSSMsgClass = new WSSMsgClass(Data);
-            num = Data.Length;
+            lastLen = Data.Length;
             if (wSSMsgClass.Type != -1)
             {
                 if (wSSMsgClass.Type == 2)
@@ -465,8 +455,8 @@ public class Form1 : Form
                     // The frame is cut off before decoding, so a failing Decompress throws with
                     // the buffer already advanced.
                     Data = Data.Substring((int)wSSMsgClass.PacketLen);
-                    byte[] array = Decompress(wSSMsgClass.Data);
-                    B1 += array.Length;
+                    byte[] samples = Decompress(wSSMsgClass.Data);
+                    B1 += samples.Length;
                     T1 += wSSMsgClass.Data.Length;
                     // The label shows compressed bytes as a percentage of decompressed bytes, e.g.
                     // 400 received for 1600 decoded gives 25.000. With B1 still zero the division
@@ -484,7 +474,7 @@ public class Form1 : Form
                         // half a second at 8000 bytes per second) are waiting, which caps latency.
                         if (waveProvider.BufferedBytes < 4100)
                         {
-                            waveProvider.AddSamples(array, 0, array.Length);
+                            waveProvider.AddSamples(samples, 0, samples.Length);
                         }
                     }
                 }
@@ -501,7 +491,7 @@ public class Form1 : Form
             // through a queued Invoke while Data is still being parsed.
             My.MyProject.Application.DoEvents();
         }
-        while (wSSMsgClass.PacketLen < num);
+        while (wSSMsgClass.PacketLen < lastLen);
         // Whatever is left after the loop is kept as the start of the next chunk.
         RecDataOffenTCAudioCl1 = Data;
         // A remainder over 3200 characters is treated as unrecoverable and thrown away, so parsing
@@ -516,9 +506,7 @@ public class Form1 : Form
     {
         if (InvokeRequired)
         {
-            delClientDisConnectedTC1 method = new delClientDisConnectedTC1(ClientDisConnectedTC1);
-            object[] args = new object[1] { Why };
-            Invoke(method, args);
+            Invoke(new delClientDisConnectedTC1(ClientDisConnectedTC1), new object[] { Why });
             return;
         }
         try
@@ -534,24 +522,22 @@ public class Form1 : Form
     {
         if (InvokeRequired)
         {
-            delClientConnectedTC1 method = new delClientConnectedTC1(ClientConnectedTC1);
-            object[] args = new object[2] { IP, Port };
-            Invoke(method, args);
+            Invoke(new delClientConnectedTC1(ClientConnectedTC1), new object[] { IP, Port });
             return;
         }
         try
         {
-            string text = "/stream.low.1?dev=1";
+            string resource = "/stream.low.1?dev=1";
             // Once the TCP connection is up, a WebSocket upgrade request for stream 1 is sent; its
             // User-Agent carries the application's major, minor and build version.
-            string text2 = "GET " + text + " HTTP/1.1\r\nUser-Agent: TETRAcontrol Test v" + My.MyProject.Application.Info.Version.Major.ToString() + "." + My.MyProject.Application.Info.Version.Minor.ToString() + "." + My.MyProject.Application.Info.Version.Build.ToString() + "\r\n";
-            text2 += "Cookie: UserKey=<USER_KEY>\r\n";
+            string request = "GET " + resource + " HTTP/1.1\r\nUser-Agent: TETRAcontrol Test v" + My.MyProject.Application.Info.Version.Major.ToString() + "." + My.MyProject.Application.Info.Version.Minor.ToString() + "." + My.MyProject.Application.Info.Version.Build.ToString() + "\r\n";
+            request += "Cookie: UserKey=<USER_KEY>\r\n";
             // Version 13 and a fixed key form the upgrade headers; the reply is only checked for
             // Sec-WebSocket-Accept, not validated against the key.
-            text2 += "Sec-WebSocket-Version: 13\r\nSec-WebSocket-Key: 9NjxsMu8zUgv+vz8QjJXaQ==\r\nConnection: keep-alive, Upgrade\r\nUpgrade: websocket\r\n\r\n";
+            request += "Sec-WebSocket-Version: 13\r\nSec-WebSocket-Key: 9NjxsMu8zUgv+vz8QjJXaQ==\r\nConnection: keep-alive, Upgrade\r\nUpgrade: websocket\r\n\r\n";
             if (TCAudioCl1.IsConnected)
             {
-                TCAudioCl1.SendData(text2);
+                TCAudioCl1.SendData(request);
             }
             My.MyProject.Application.DoEvents();
         }
@@ -564,9 +550,7 @@ public class Form1 : Form
     {
         if (InvokeRequired)
         {
-            delRecDataTC2 method = new delRecDataTC2(RecDataTC2);
-            object[] args = new object[1] { Data };
-            Invoke(method, args);
+            Invoke(new delRecDataTC2(RecDataTC2), new object[] { Data });
             return;
         }
         // Mirrors RecDataTC1 for the second stream, with its own remainder buffer, counters, label
@@ -582,19 +566,19 @@ public class Form1 : Form
         {
             return;
         }
-        int num = Data.Length;
+        int lastLen = Data.Length;
         WSSMsgClass wSSMsgClass;
         do
         {
             wSSMsgClass = new WSSMsgClass(Data);
-            num = Data.Length;
+            lastLen = Data.Length;
             if (wSSMsgClass.Type != -1)
             {
                 if (wSSMsgClass.Type == 2)
                 {
                     Data = Data.Substring((int)wSSMsgClass.PacketLen);
-                    byte[] array = Decompress(wSSMsgClass.Data);
-                    B2 += array.Length;
+                    byte[] samples = Decompress(wSSMsgClass.Data);
+                    B2 += samples.Length;
                     T2 += wSSMsgClass.Data.Length;
                     Label2.Text = Strings.Format((double)T2 / B2 * 100.0, "00.000");
                     if (PlayStarted)
@@ -606,7 +590,7 @@ public class Form1 : Form
                         // Same 4100-byte latency cap as channel 1.
                         if (waveProvider2.BufferedBytes < 4100)
                         {
-                            waveProvider2.AddSamples(array, 0, array.Length);
+                            waveProvider2.AddSamples(samples, 0, samples.Length);
                         }
                     }
                 }
@@ -621,7 +605,7 @@ public class Form1 : Form
             }
             My.MyProject.Application.DoEvents();
         }
-        while (wSSMsgClass.PacketLen < num);
+        while (wSSMsgClass.PacketLen < lastLen);
         RecDataOffenTCAudioCl2 = Data;
         // Same 3200-character cap on the leftover buffer as channel 1.
         if (RecDataOffenTCAudioCl2.Length > 3200)
@@ -634,9 +618,7 @@ public class Form1 : Form
     {
         if (InvokeRequired)
         {
-            delClientDisConnectedTC2 method = new delClientDisConnectedTC2(ClientDisConnectedTC2);
-            object[] args = new object[1] { Why };
-            Invoke(method, args);
+            Invoke(new delClientDisConnectedTC2(ClientDisConnectedTC2), new object[] { Why });
             return;
         }
         try
@@ -652,21 +634,19 @@ public class Form1 : Form
     {
         if (InvokeRequired)
         {
-            delClientConnectedTC2 method = new delClientConnectedTC2(ClientConnectedTC2);
-            object[] args = new object[2] { IP, Port };
-            Invoke(method, args);
+            Invoke(new delClientConnectedTC2(ClientConnectedTC2), new object[] { IP, Port });
             return;
         }
         try
         {
             // Same handshake as channel 1, but it asks for stream 2.
-            string text = "/stream.low.2?dev=2";
-            string text2 = "GET " + text + " HTTP/1.1\r\nUser-Agent: TETRAcontrol Test v" + My.MyProject.Application.Info.Version.Major.ToString() + "." + My.MyProject.Application.Info.Version.Minor.ToString() + "." + My.MyProject.Application.Info.Version.Build.ToString() + "\r\n";
-            text2 += "Cookie: UserKey=<USER_KEY>\r\n";
-            text2 += "Sec-WebSocket-Version: 13\r\nSec-WebSocket-Key: 9NjxsMu8zUgv+vz8QjJXaQ==\r\nConnection: keep-alive, Upgrade\r\nUpgrade: websocket\r\n\r\n";
+            string resource = "/stream.low.2?dev=2";
+            string request = "GET " + resource + " HTTP/1.1\r\nUser-Agent: TETRAcontrol Test v" + My.MyProject.Application.Info.Version.Major.ToString() + "." + My.MyProject.Application.Info.Version.Minor.ToString() + "." + My.MyProject.Application.Info.Version.Build.ToString() + "\r\n";
+            request += "Cookie: UserKey=<USER_KEY>\r\n";
+            request += "Sec-WebSocket-Version: 13\r\nSec-WebSocket-Key: 9NjxsMu8zUgv+vz8QjJXaQ==\r\nConnection: keep-alive, Upgrade\r\nUpgrade: websocket\r\n\r\n";
             if (TCAudioCl2.IsConnected)
             {
-                TCAudioCl2.SendData(text2);
+                TCAudioCl2.SendData(request);
             }
             My.MyProject.Application.DoEvents();
         }
