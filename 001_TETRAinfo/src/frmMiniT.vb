@@ -180,9 +180,9 @@ Public Class frmMiniT
 
                         ' ShowText activates the banner. The previous foreground window is put back
                         ' afterwards so the user's focus is not taken.
-                        Dim middle As IntPtr = GetForegroundWindow()
+                        Dim previousWindow As IntPtr = GetForegroundWindow()
                         ShowText(T)
-                        SetForegroundWindow(middle)
+                        SetForegroundWindow(previousWindow)
                     End If
                 End If
             Catch ex As Exception
@@ -231,9 +231,9 @@ Public Class frmMiniT
 
                         If My.Settings.Key1Text <> "" Then If ht.GSSIname.Contains(My.Settings.Key1Text) Then T.pbColor = My.Settings.Key1Color
 
-                        Dim middle As IntPtr = GetForegroundWindow()
+                        Dim previousWindow As IntPtr = GetForegroundWindow()
                         ShowText(T)
-                        SetForegroundWindow(middle)
+                        SetForegroundWindow(previousWindow)
                     End If
                 End If
             Catch ex As Exception
@@ -652,8 +652,7 @@ Public Class frmMiniT
             ' The font is rebuilt only when both a name and a size above 1 were read. Otherwise
             ' the previous font stays.
             If FFName <> "" AndAlso FFSize > 1 Then
-                Dim F2 As New Font(FFName, FFSize, CType(FFStyle, FontStyle))
-                cfgForeFont = F2
+                cfgForeFont = New Font(FFName, FFSize, CType(FFStyle, FontStyle))
 
                 lbl1.ForeColor = cfgForeColor
                 lbl1.Font = cfgForeFont
@@ -1178,9 +1177,9 @@ Public Class frmMiniT
             ' A radioID outside 0 to 8 throws here, and the Catch drops the message.
             T.pbColor = TCgeraet(CC.radioID).BackColor
 
-            Dim middle As IntPtr = GetForegroundWindow()
+            Dim previousWindow As IntPtr = GetForegroundWindow()
             ShowText(T)
-            SetForegroundWindow(middle)
+            SetForegroundWindow(previousWindow)
         Catch ex As Exception
 
         End Try
@@ -1204,9 +1203,9 @@ Public Class frmMiniT
 
             T.pbColor = TCgeraet(CC.radioID).BackColor
 
-            Dim middle As IntPtr = GetForegroundWindow()
+            Dim previousWindow As IntPtr = GetForegroundWindow()
             ShowText(T)
-            SetForegroundWindow(middle)
+            SetForegroundWindow(previousWindow)
         Catch ex As Exception
 
         End Try
@@ -1230,9 +1229,9 @@ Public Class frmMiniT
 
             T.pbColor = TCgeraet(CC.radioID).BackColor
 
-            Dim middle As IntPtr = GetForegroundWindow()
+            Dim previousWindow As IntPtr = GetForegroundWindow()
             ShowText(T)
-            SetForegroundWindow(middle)
+            SetForegroundWindow(previousWindow)
         Catch ex As Exception
 
         End Try
