@@ -191,10 +191,11 @@ public class Form1 : Form
         _ = (NAudio.CoreAudioApi.MMDevice)comboWasapiDevices.SelectedItem;
         _ = WaveIn.GetCapabilities(0).ToString();
         int device = 0;
+        int deviceCount = WaveIn.DeviceCount;
         // The combo box lists Core Audio endpoints while recording uses WaveIn indices, so the two
         // are matched by product-name prefix. The last match wins, and with no match device 0 is
         // used.
-        for (int i = 0; i < WaveIn.DeviceCount; i++)
+        for (int i = 0; i < deviceCount; i++)
         {
             if (comboWasapiDevices.SelectedItem.ToString().StartsWith(WaveIn.GetCapabilities(i).ProductName))
             {
@@ -229,7 +230,8 @@ public class Form1 : Form
         // zero.
         if (version.Major >= 6)
         {
-            for (int i = 0; i < WaveIn.DeviceCount; i++)
+            int deviceCount = WaveIn.DeviceCount;
+            for (int i = 0; i < deviceCount; i++)
             {
                 txtDev.Text += i.ToString() + "=" + WaveIn.GetCapabilities(i).ProductName + " (" + WaveIn.GetCapabilities(i).Channels.ToString() + " Ch)\r\n";
             }
